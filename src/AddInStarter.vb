@@ -174,7 +174,9 @@ Public Class AddInStarter
     Private Sub dataBaseInfoCommandBarButton_Click(ByVal ctrl As Microsoft.Office.Core.CommandBarButton, ByRef cancelDefault As Boolean) Handles _dataBaseInfoCommandBarButton.Click
         ' Achtung: currentdb ist von den Eigenschaften abhängig in denen die
         ' Funktionsaufrufe erfolgen
-        MsgBox(accessApplication.CurrentDb.Name)
+        If Not accessApplication.CurrentDb Is Nothing Then
+            MsgBox(accessApplication.CurrentDb.Name)
+        End If
     End Sub
 
 #End Region

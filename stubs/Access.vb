@@ -12,6 +12,10 @@ Namespace Microsoft.Office.Interop.Access
             databasePath = System.IO.Path.GetFullPath(filepath)
         End Sub
 
+        Public Sub CloseCurrentDatabase()
+            databasePath = Nothing
+        End Sub
+
         Public Function CurrentDb() As Dao.Database
             If databasePath Is Nothing Then Return Nothing
             Return New Dao.Database(databasePath)

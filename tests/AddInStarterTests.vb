@@ -81,6 +81,9 @@ Public Class AddInStarterTests
         Dim access = AccessWithDatabase()
         Load(access)
         Assert.Equal({database}, Click(access, "Currentdb.Name"))
+
+        access.CloseCurrentDatabase()
+        Assert.Empty(Click(access, "Currentdb.Name"))
     End Sub
 
     <Fact>
