@@ -174,8 +174,9 @@ Public Class AddInStarter
     Private Sub dataBaseInfoCommandBarButton_Click(ByVal ctrl As Microsoft.Office.Core.CommandBarButton, ByRef cancelDefault As Boolean) Handles _dataBaseInfoCommandBarButton.Click
         ' Achtung: currentdb ist von den Eigenschaften abhängig in denen die
         ' Funktionsaufrufe erfolgen
-        If Not accessApplication.CurrentDb Is Nothing Then
-            MsgBox(accessApplication.CurrentDb.Name)
+        Dim currentDatabase = accessApplication.CurrentDb
+        If Not currentDatabase Is Nothing Then
+            MsgBox(currentDatabase.Name)
         End If
     End Sub
 
