@@ -6,8 +6,7 @@ Imports System.Runtime.InteropServices
 
 Public Class UnsichtbareKlasse
     Public Function Testfunktion() As String
-        Dim returnValue As String = "Dieser Text kommt von der Testfunktion der COM-unsichtbaren Klasse"
-        Return returnValue
+        Return "Dieser Text kommt von der Testfunktion der COM-unsichtbaren Klasse"
     End Function
 End Class
 ''' <summary>
@@ -119,8 +118,7 @@ Public Class AddInStarter
     ''' Testfunktion zu Testzwecken</summary>
     ''' <returns>Zur Demonstration Text</returns>
     Public Function Testfunktion() As String
-        Dim returnValue As String = "Dieser Text kommt von der Testfunktion"
-        Return returnValue
+        Return "Dieser Text kommt von der Testfunktion"
     End Function
 
 #End Region
